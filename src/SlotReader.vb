@@ -13,6 +13,14 @@ Module SlotReader
 
     Friend Sub ReadSlots()
 
+        ' RESTART SIGNAL FROM THE MACHINE: empty the history and start the time again
+        If Slots.ReadSlot(SlotRestart) > 0.5 Then
+            DataArray1.Clear()
+            DrawBitmap.SelectedIndex = 0
+            SW1.Restart()
+            DrawBitmap.UpdateImage = True
+        End If
+
         If FlagTrueXYZ Then
             ' Each axis is the difference of two adjacent slots, so the defaults 1, 3 and 5 read
             ' the pairs 1-2, 3-4 and 5-6.
