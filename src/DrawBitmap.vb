@@ -12,6 +12,16 @@ Module DrawBitmap
         Return Math.Cos(Angle * Math.PI / 180) > 0
     End Function
 
+    ' ZOOM by 1.2 around pixel (X, Y): the millimetre under it stays in place.
+    Friend Sub Zoom(ByVal X As Integer, ByVal Y As Integer, ByVal Delta As Integer)
+        Dim Xmm As Single = StartX + X / PixelPerMM
+        Dim Ymm As Single = StartY + Y / PixelPerMM
+        If Delta > 0 Then PixelPerMM *= 1.2F Else PixelPerMM /= 1.2F
+        StartX = Xmm - X / PixelPerMM
+        StartY = Ymm - Y / PixelPerMM
+        UpdateImage = True
+    End Sub
+
     Private Function ToPixel(ByVal Xmm As Single, ByVal Ymm As Single) As PointF
         Return New PointF((Xmm - StartX) * PixelPerMM, (Ymm - StartY) * PixelPerMM)
     End Function

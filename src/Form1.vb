@@ -45,13 +45,11 @@ Public Class Form1
     ' ZOOM, PAN AND INSPECT
     '-------------------------------------------------------------------------------------------------
     Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseWheel
-        ' The millimetre under the pointer stays in place.
-        Dim Xmm As Single = StartX + e.X / PixelPerMM
-        Dim Ymm As Single = StartY + e.Y / PixelPerMM
-        If e.Delta > 0 Then PixelPerMM *= 1.2F Else PixelPerMM /= 1.2F
-        StartX = Xmm - e.X / PixelPerMM
-        StartY = Ymm - e.Y / PixelPerMM
-        DrawBitmap.UpdateImage = True
+        DrawBitmap.Zoom(e.X, e.Y, e.Delta)
+    End Sub
+
+    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.MouseEnter
+        PictureBox1.Focus()
     End Sub
 
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PictureBox1.MouseDown

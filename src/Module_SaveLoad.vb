@@ -360,9 +360,9 @@ Module Module_SaveLoad
 
     Friend Function RemoveExtension(ByVal str As String) As String
         On Error Resume Next
-        ' Directory and base name are joined with "\" and the extension is dropped. An error makes
-        ' the function return Nothing.
-        Return System.IO.Path.GetDirectoryName(str) + "\" + System.IO.Path.GetFileNameWithoutExtension(str)
+        ' Directory and base name are joined with the system's separator and the extension is
+        ' dropped. An error makes the function return Nothing.
+        Return System.IO.Path.Combine(System.IO.Path.GetDirectoryName(str), System.IO.Path.GetFileNameWithoutExtension(str))
     End Function
     '===========================================================================
 
