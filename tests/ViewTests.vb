@@ -70,14 +70,19 @@ Public Class ViewTests
 
     <Fact>
     Public Sub SaveImageWritesTheChosenExtensionInItsFormat()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "DortaLorTest")
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Using bmp As New Bitmap(20, 10)
             SaveImage(bmp, Path.Combine(dir, "a.bmp"), "PNG", 90)
             SaveImage(bmp, Path.Combine(dir, "a.bmp"), "jpg", 90)
+            Dim cwd As String = Directory.GetCurrentDirectory()
+            Directory.SetCurrentDirectory(dir)
+            SaveImage(bmp, "b.bmp", "png", 90)
+            Directory.SetCurrentDirectory(cwd)
         End Using
         Assert.Equal({&H89, &H50, &H4E, &H47}, File.ReadAllBytes(Path.Combine(dir, "a.png")).Take(4).Select(Function(b) CInt(b)))
         Assert.Equal({&HFF, &HD8}, File.ReadAllBytes(Path.Combine(dir, "a.jpg")).Take(2).Select(Function(b) CInt(b)))
+        Assert.True(File.Exists(Path.Combine(dir, "b.png")))
         Directory.Delete(dir, True)
     End Sub
 
