@@ -9,7 +9,6 @@ Module SewInfo
         Dim minIndex As Integer
         Dim minDistance As Double = Double.MaxValue
         Dim OldX As Single = Single.MinValue
-        Dim OldY As Single
 
         For i As Integer = 0 To DataArray1.GetNumEntries - 1
             Dim DS As DataArray.DataSample = DataArray1.GetElement(i)
@@ -22,7 +21,6 @@ Module SewInfo
                 End If
             End If
             OldX = DS.x
-            OldY = DS.y
         Next
         ' The selection changes only when the nearest sample is closer than 1. With no samples,
         ' minDistance stays at MaxValue and nothing changes.
